@@ -21,7 +21,7 @@ Module Program
         If Not Integer.TryParse(args(1), State) OrElse State < 0 OrElse State > 127 Then Return -5
 
         ' The part's vector file lies beside the program, and its "//#V" line names the loader.
-        Dim FileName As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(Program).Assembly.Location), Part & ".vec")
+        Dim FileName As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, Part & ".vec")
         If Not IO.File.Exists(FileName) Then Return -4
         Dim Version As String = ""
         For Each line As String In IO.File.ReadLines(FileName)

@@ -1,0 +1,23 @@
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Points the D2XX stand-in (stubs/ftd2xx) at an adapter and a fresh log for one test.
+''' </summary>
+Module Adapter
+
+    ' The C library's own setenv, since .NET removes a variable that is set to an empty string.
+    Private Declare Function setenv Lib "libc" (ByVal name As String, ByVal value As String, ByVal overwrite As Integer) As Integer
+
+    Function Attach(ByVal Description As String, Optional ByVal Stall As Boolean = False) As String
+        Dim Log As String = Path.GetTempFileName()
+        setenv("FTD2XX_DEVICE", Description, 1)
+        setenv("FTD2XX_LOG", Log, 1)
+        setenv("FTD2XX_STALL", If(Stall, "1", "0"), 1)
+        Return Log
+    End Function
+
+    Function Lines(ByVal Log As String) As String()
+        Return File.ReadAllLines(Log)
+    End Function
+
+End Module
