@@ -69,7 +69,7 @@ Module Program
 
         If args(2) = "1" Then
             MessageBox.Show("Part Number = " & Part & ", Attenuation State = " & State & ", " & _
-                            IIf(Serial, "Serial", "Latched Parallel") & " programming", "DSA Evaluation Software")
+                            If(Serial, "Serial", "Latched Parallel") & " programming", "DSA Evaluation Software")
         End If
         Return 0
 
