@@ -16,8 +16,4 @@ Module Adapter
         Return Log
     End Function
 
-    Function Lines(ByVal Log As String) As String()
-        Return File.ReadAllLines(Log)
-    End Function
-
 End Module

@@ -19,7 +19,7 @@ Public Class PeregrineFunctionsTests
         Assert.Equal("FT232R USB UART" & vbCrLf, OpenFTDI())
         Assert.Equal("", CloseFTDI())
         Assert.StartsWith("FAILURE", OpenFTDI("Peregrine USB-iSPI/MIPI"))
-        Assert.Equal(New String() {"open FT232R USB UART", "purge 03", "close"}, Lines(Log))
+        Assert.Equal(New String() {"open FT232R USB UART", "purge 03", "close"}, File.ReadAllLines(Log))
         Attach("")
         Assert.StartsWith("Failure: no USB interfaces detected", OpenFTDI())
         Assert.Equal("", CloseFTDI())
@@ -30,7 +30,7 @@ Public Class PeregrineFunctionsTests
         Dim Log As String = Attach("FT232R USB UART")
         OpenFTDI()
         Assert.Equal(0, OutputVector(New Byte() {&H3, &H85}, 2))
-        Assert.Contains("write 03 85", Lines(Log))
+        Assert.Contains("write 03 85", File.ReadAllLines(Log))
         Attach("FT232R USB UART", Stall:=True)
         Assert.Equal(-1, OutputVector(New Byte() {&H1}, 1))
         CloseFTDI()
@@ -44,7 +44,7 @@ Public Class PeregrineFunctionsTests
         CloseFTDI()
         Assert.Equal(New String() {"open Peregrine USB-iSPI/MIPI", "purge 03",
                                    "rts 0", "bitmode F2 00", "rts 1", "bitmode F1 00", "rts 0", "bitmode F4 00",
-                                   "close"}, Lines(Log))
+                                   "close"}, File.ReadAllLines(Log))
     End Sub
 
     <Fact>
@@ -63,7 +63,7 @@ Public Class PeregrineFunctionsTests
         SetLED(True)
         SetLED(False)
         CloseFTDI()
-        Assert.Equal(New String() {"write 08", "write 00"}, Lines(Log).Where(Function(l) l.StartsWith("write")))
+        Assert.Equal(New String() {"write 08", "write 00"}, File.ReadAllLines(Log).Where(Function(l) l.StartsWith("write")))
     End Sub
 
 End Class

@@ -5,14 +5,14 @@ Public Class ProgramTests
         Dim Log As String = Attach("FT232R USB UART")
         Assert.Equal(0, Program.Main({"PE43704", "17", "0", "0"}))
         Assert.Equal(New String() {"open FT232R USB UART", "purge 03",
-                                   "write 00 80 84 00 04 00 04 00 04 80 84 00 04 00 04 02 00", "close"}, Lines(Log))
+                                   "write 00 80 84 00 04 00 04 00 04 80 84 00 04 00 04 02 00", "close"}, File.ReadAllLines(Log))
     End Sub
 
     <Fact>
     Sub MainProgramsTheLatchedParallelPattern()
         Dim Log As String = Attach("FT232R USB UART")
         Assert.Equal(0, Program.Main({"PE43704", "17", "0", "1"}))
-        Assert.Contains("write 24 26 24", Lines(Log))
+        Assert.Contains("write 24 26 24", File.ReadAllLines(Log))
     End Sub
 
     <Fact>
