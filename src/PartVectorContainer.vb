@@ -123,8 +123,9 @@ Friend Class PartVectorContainer
 #End Region
 
     Public Function LoadTestVectorV3(ByVal FileName As String) As Boolean
+        Dim tr As System.IO.TextReader = Nothing
         Try
-            Dim tr As System.IO.TextReader = New System.IO.StreamReader(FileName)
+            tr = New System.IO.StreamReader(FileName)
             Dim line As String
             Dim patternEncoded As String
             Dim items() As String
@@ -161,7 +162,7 @@ Friend Class PartVectorContainer
                     For i = 0 To UBound(items)
                         _Pins(i) = items(i).Trim
                     Next
-                    parseBitOrder(line)
+                    If Not parseBitOrder(line) Then Throw New Exception("Pin order not parsed")
                 End If
 
                 If Left(line, 4) = "//#P" Then
@@ -195,7 +196,7 @@ Friend Class PartVectorContainer
                             End If
 
                             ' A row with fewer than two asterisks makes Mid or GetOutBuffer throw.
-                            ' The Catch then ends the whole load, and the reader is not closed.
+                            ' The Catch then ends the whole load.
                             patternStart = InStr(line, "*")
                             patternEnd = InStrRev(line, "*")
                             patternEncoded = Mid(line, patternStart, patternEnd - patternStart + 1)
@@ -237,7 +238,9 @@ Friend Class PartVectorContainer
                 End If
             Loop
             tr.Close()
+            Return True
         Catch ex As Exception
+            If tr IsNot Nothing Then tr.Close()
             MsgBox("Unable to process Test Vector file. Possibly malformed or wrong file version.")
         End Try
 
@@ -245,12 +248,13 @@ Friend Class PartVectorContainer
 
 
     Public Function LoadTestVectorV4(ByVal FileName As String) As Boolean
+        Dim tr As System.IO.TextReader = Nothing
         Try
             ' Only the lookup-table fields are reset. Version, description, pins and patterns
             ' carry over from any earlier load on this instance.
             _LookupTableEnabled = False
             _LookupTableFilename = ""
-            Dim tr As System.IO.TextReader = New System.IO.StreamReader(FileName)
+            tr = New System.IO.StreamReader(FileName)
             Dim line As String
 
             Dim patternEncoded As String
@@ -273,9 +277,8 @@ Friend Class PartVectorContainer
                 'new stuff added Feb 13, 2014
 
                 If line.ToUpper.TrimStart.StartsWith("//#V") Then
-                    ' With the tag at the start of the line, this takes the rest of the line,
-                    ' trimmed.
-                    _Version = line.Substring(line.IndexOf("//#V") + 4, line.Length - 4).Trim
+                    ' This takes the rest of the line after the tag, trimmed.
+                    _Version = line.Substring(line.ToUpper.IndexOf("//#V") + 4).Trim
                 ElseIf Left(line, 4) = "//#C" Then
                     _Protocol = line.Substring(line.IndexOf("//#C") + 4, line.Length - 4).Trim
                 ElseIf Left(line, 4) = "//#D" Then
@@ -297,7 +300,7 @@ Friend Class PartVectorContainer
                         For i = 0 To UBound(items)
                             _Pins(i) = items(i).Trim
                         Next
-                        parseBitOrder(line)
+                        If Not parseBitOrder(line) Then Throw New Exception("Pin order not parsed")
                     End If
 
                     If Left(line, 4) = "//#P" Then
@@ -350,7 +353,9 @@ Friend Class PartVectorContainer
                 End If
             Loop
             tr.Close()
+            Return True
         Catch ex As Exception
+            If tr IsNot Nothing Then tr.Close()
             MsgBox("Unable to process Test Vector file. Possibly malformed or wrong file version.")
         End Try
 
@@ -412,10 +417,9 @@ Friend Class PartVectorContainer
         PeregrineFunctions.PIN_ORDER.Clear()
         PeregrineFunctions.PIN_VALS.Clear()
 
-        ' Dictionary.Add throws on a repeated key. CTS and LED both add "PIN_CTS", and every
-        ' unknown name adds "pin" to PIN_VALS, so a list with both, or with two unknown names,
-        ' throws here. The method then returns False with the tables holding only the columns
-        ' before the failing name.
+        ' Dictionary.Add throws on a repeated key. CTS and LED both add "PIN_CTS", so a list with
+        ' both, or with a name twice, throws here. The method then returns False with the tables
+        ' holding only the columns before the failing name, and the loader ends the load.
         Try
             ' Loop through each pin name to build the names and order dictionary
             For Each pinName As String In items
@@ -477,7 +481,7 @@ Friend Class PartVectorContainer
                         PeregrineFunctions.PIN_NAMES.Add(pinName, colCount)
                         PeregrineFunctions.PIN_ORDER.Add(colName,
                                               &H0)
-                        PeregrineFunctions.PIN_VALS.Add("pin", 0)
+                        PeregrineFunctions.PIN_VALS.Add(pinName, 0)
                 End Select
             Next
             Return True

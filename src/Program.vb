@@ -32,16 +32,16 @@ Module Program
         Next
 
         Dim Vectors As New PartVectorContainer
+        Dim Loaded As Boolean
         Select Case Version
             Case "3"
-                Vectors.LoadTestVectorV3(FileName)
+                Loaded = Vectors.LoadTestVectorV3(FileName)
             Case "4"
-                Vectors.LoadTestVectorV4(FileName)
+                Loaded = Vectors.LoadTestVectorV4(FileName)
             Case "5"
-                Vectors.LoadTestVectorV5(FileName)
-            Case Else
-                Return -4
+                Loaded = Vectors.LoadTestVectorV5(FileName)
         End Select
+        If Not Loaded Then Return -4
 
         Dim Pattern As PartVectorContainer.TestVectors
         If Serial And State < Vectors.NumPatternsSerial Then

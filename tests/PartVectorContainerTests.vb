@@ -9,9 +9,9 @@ Public Class PartVectorContainerTests
     <Fact>
     Sub LoadTestVectorV3FillsBothSetsInPinOrder()
         Dim Vectors As New PartVectorContainer
-        Vectors.LoadTestVectorV3(VectorFile("//#V3", "//#D Test part", "//#O VIO, SEN, SCL",
-                                            "MAIN_PAT #ATTx0 0", "{", "*101*", "*011*", "}",
-                                            "MAIN_PAT #PATTx0 0", "{", "*110*", "}"))
+        Assert.True(Vectors.LoadTestVectorV3(VectorFile("//#V3", "//#D Test part", "//#O VIO, SEN, SCL",
+                                                        "MAIN_PAT #ATTx0 0", "{", "*101*", "*011*", "}",
+                                                        "MAIN_PAT #PATTx0 0", "{", "*110*", "}")))
         Assert.Equal("3", Vectors.Version)
         Assert.Equal(" Test part" & vbNewLine, Vectors.Description)
         Assert.Equal(New String() {"VIO", "SEN", "SCL"}, Vectors.PinList)
@@ -30,7 +30,7 @@ Public Class PartVectorContainerTests
             Dim FileName As String = VectorFile("//#V" & Version, "", "//#L table.csv", "//#O SDA, SCL",
                                                 "MAIN_PAT #ATTx0 0", "{", "*10*", "}",
                                                 "MAIN_PAT #PATTx1 0", "{", "*01*", "}")
-            If Version = "4" Then Vectors.LoadTestVectorV4(FileName) Else Vectors.LoadTestVectorV5(FileName)
+            Assert.True(If(Version = "4", Vectors.LoadTestVectorV4(FileName), Vectors.LoadTestVectorV5(FileName)))
             Assert.Equal(Version, Vectors.Version)
             Assert.True(Vectors.LookupTableEnabled)
             Assert.Equal("table.csv", Vectors.LookupTableFilename)
@@ -43,13 +43,15 @@ Public Class PartVectorContainerTests
     End Sub
 
     <Fact>
-    Sub PinOrderKeepsUnknownColumnsAndStopsAtASharedBit()
+    Sub PinOrderKeepsUnknownColumnsAndFailsTheLoadAtASharedBit()
         Dim Vectors As New PartVectorContainer
-        Vectors.LoadTestVectorV3(VectorFile("//#V3", "//#O VIO, XYZ, SCL", "MAIN_PAT #ATTx0 0", "{", "*111*", "}"))
-        Assert.Equal(New Byte() {&H5}, Vectors.PatternsSerial(0).OutBuffer)
-        Assert.Equal(1, PIN_NAMES("XYZ"))
+        Using WindowCloser()
+            Assert.True(Vectors.LoadTestVectorV3(VectorFile("//#V3", "//#O VIO, XYZ, ABC, SCL", "MAIN_PAT #ATTx0 0", "{", "*1111*", "}")))
+            Assert.Equal(New Byte() {&H5}, Vectors.PatternsSerial(0).OutBuffer)
+            Assert.Equal(2, PIN_NAMES("ABC"))
 
-        Vectors.LoadTestVectorV3(VectorFile("//#V3", "//#O VIO, CTS, LED, SCL"))
+            Assert.False(Vectors.LoadTestVectorV3(VectorFile("//#V3", "//#O VIO, CTS, LED, SCL")))
+        End Using
         Assert.Equal(New String() {"COL0", "COL1"}, PIN_ORDER.Keys)
     End Sub
 

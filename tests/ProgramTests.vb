@@ -18,13 +18,7 @@ Public Class ProgramTests
     <Fact>
     Sub MainWithTheInterfaceEndsWhenItIsClosed()
         Attach("FT232R USB UART")
-        Dim Shown As String = Nothing
-        Using Closer As New Timer With {.Interval = 500, .Enabled = True}
-            AddHandler Closer.Tick, Sub()
-                                        If Application.OpenForms.Count = 0 Then Exit Sub
-                                        Shown = Application.OpenForms(0).Text
-                                        Application.OpenForms(0).Close()
-                                    End Sub
+        Using WindowCloser()
             Assert.Equal(0, Program.Main({"PE43704", "17", "1", "0"}))
         End Using
         Assert.Equal("DSA Evaluation Software", Shown)
