@@ -11,7 +11,7 @@ Public Class clHelp
     ''' command line callers script against, so keep them matching the program's behaviour. In the
     ''' example, state 17 gives 4.25 dB, which is 17 steps of 0.25 dB.
     ''' </summary>
-    Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Sub clHelp_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'This routine sets the text for the help routine.
 
         TextBox1.Text = "This software can be run from the command line. " + vbCrLf + vbCrLf + _
