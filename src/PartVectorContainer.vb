@@ -433,55 +433,55 @@ Friend Class PartVectorContainer
                     Case "VIO"
                         PeregrineFunctions.PIN_NAMES.Add("PIN_TX", colCount)
                         PeregrineFunctions.PIN_ORDER.Add(colName,
-                                              &H1)
-                        PeregrineFunctions.PIN_VALS.Add("PIN_TX", 1)
+                                              PeregrineFunctions.PIN_TX)
+                        PeregrineFunctions.PIN_VALS.Add("PIN_TX", PeregrineFunctions.PIN_TX)
                     Case "SEN"
                         PeregrineFunctions.PIN_NAMES.Add("PIN_RX", colCount)
                         PeregrineFunctions.PIN_ORDER.Add(colName,
-                                              &H2)
-                        PeregrineFunctions.PIN_VALS.Add("PIN_RX", 2)
+                                              PeregrineFunctions.PIN_RX)
+                        PeregrineFunctions.PIN_VALS.Add("PIN_RX", PeregrineFunctions.PIN_RX)
                     Case "SCL"
                         PeregrineFunctions.PIN_NAMES.Add("PIN_RTS", colCount)
                         PeregrineFunctions.PIN_ORDER.Add(colName,
-                                              &H4)
-                        PeregrineFunctions.PIN_VALS.Add("PIN_RTS", 4)
+                                              PeregrineFunctions.PIN_RTS)
+                        PeregrineFunctions.PIN_VALS.Add("PIN_RTS", PeregrineFunctions.PIN_RTS)
                     Case "CTS"
                         PeregrineFunctions.PIN_NAMES.Add("PIN_CTS", colCount)
                         PeregrineFunctions.PIN_ORDER.Add(colName,
-                                              &H8)
-                        PeregrineFunctions.PIN_VALS.Add("PIN_CTS", 8)
+                                              PeregrineFunctions.PIN_CTS)
+                        PeregrineFunctions.PIN_VALS.Add("PIN_CTS", PeregrineFunctions.PIN_CTS)
                     Case "LED"
                         PeregrineFunctions.PIN_NAMES.Add("PIN_CTS", colCount)
                         PeregrineFunctions.PIN_ORDER.Add(colName,
-                                              &H8)
-                        PeregrineFunctions.PIN_VALS.Add("PIN_CTS", 8)
+                                              PeregrineFunctions.PIN_CTS)
+                        PeregrineFunctions.PIN_VALS.Add("PIN_CTS", PeregrineFunctions.PIN_CTS)
                     Case "SEN2"
                         PeregrineFunctions.PIN_NAMES.Add("PIN_DTR", colCount)
                         PeregrineFunctions.PIN_ORDER.Add(colName,
-                                              &H10)
-                        PeregrineFunctions.PIN_VALS.Add("PIN_DTR", 16)
+                                              PeregrineFunctions.PIN_DTR)
+                        PeregrineFunctions.PIN_VALS.Add("PIN_DTR", PeregrineFunctions.PIN_DTR)
                     Case "SEN3"
                         PeregrineFunctions.PIN_NAMES.Add("PIN_DSR", colCount)
                         PeregrineFunctions.PIN_ORDER.Add(colName,
-                                              &H20)
-                        PeregrineFunctions.PIN_VALS.Add("PIN_DSR", 32)
+                                              PeregrineFunctions.PIN_DSR)
+                        PeregrineFunctions.PIN_VALS.Add("PIN_DSR", PeregrineFunctions.PIN_DSR)
                     Case "DCD"
                         PeregrineFunctions.PIN_NAMES.Add("PIN_DCD", colCount)
                         PeregrineFunctions.PIN_ORDER.Add(colName,
-                                              &H40)
-                        PeregrineFunctions.PIN_VALS.Add("PIN_DCD", 64)
+                                              PeregrineFunctions.PIN_DCD)
+                        PeregrineFunctions.PIN_VALS.Add("PIN_DCD", PeregrineFunctions.PIN_DCD)
                     Case "SDA"
                         PeregrineFunctions.PIN_NAMES.Add("PIN_RI", colCount)
                         PeregrineFunctions.PIN_ORDER.Add(colName,
-                                              &H80)
-                        PeregrineFunctions.PIN_VALS.Add("PIN_RI", 128)
+                                              PeregrineFunctions.PIN_RI)
+                        PeregrineFunctions.PIN_VALS.Add("PIN_RI", PeregrineFunctions.PIN_RI)
                     ' Unknown names still take a column so later columns keep their index, but
                     ' their bit is 0 and never drives a line.
                     Case Else
                         PeregrineFunctions.PIN_NAMES.Add(pinName, colCount)
                         PeregrineFunctions.PIN_ORDER.Add(colName,
-                                              &H0)
-                        PeregrineFunctions.PIN_VALS.Add(pinName, 0)
+                                              PeregrineFunctions.PIN_NONE)
+                        PeregrineFunctions.PIN_VALS.Add(pinName, PeregrineFunctions.PIN_NONE)
                 End Select
             Next
             Return True

@@ -28,11 +28,11 @@ Module PeregrineFunctions
     Public Sub SetLED(ByVal Level As Boolean)
 
         If Level = True Then
-            D2XX_Unit_NET.FT_Out_Buffer(0) = &H8
-            D2XX_Unit_NET.FT_Out_Buffer(1) = &H8
+            D2XX_Unit_NET.FT_Out_Buffer(0) = PIN_CTS
+            D2XX_Unit_NET.FT_Out_Buffer(1) = PIN_CTS
         ElseIf Level = False Then
-            D2XX_Unit_NET.FT_Out_Buffer(0) = &H0
-            D2XX_Unit_NET.FT_Out_Buffer(1) = &H0
+            D2XX_Unit_NET.FT_Out_Buffer(0) = PIN_NONE
+            D2XX_Unit_NET.FT_Out_Buffer(1) = PIN_NONE
         End If
 
         D2XX_Unit_NET.Write_Data_Bytes(1)
