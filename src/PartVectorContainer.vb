@@ -389,13 +389,11 @@ Friend Class PartVectorContainer
         Dim colName As String
         GetOutBuffer = &H0
         For j = 1 To Len(patternArray)
-            Dim r As String
-            r = Mid(patternArray, j, 1)
-            If r = "1" Then
+            If Mid(patternArray, j, 1) = "1" Then
                 colName = "COL" & (j - 1).ToString
                 If PeregrineFunctions.PIN_ORDER.ContainsKey(colName) Then
                     'GetOutBuffer Or = GOES LIKE x= x Or
-                    GetOutBuffer = GetOutBuffer Or CByte(PeregrineFunctions.PIN_ORDER.Item(colName))
+                    GetOutBuffer = GetOutBuffer Or PeregrineFunctions.PIN_ORDER.Item(colName)
                 End If
             End If
         Next
@@ -495,9 +493,7 @@ Friend Class PartVectorContainer
     ''' unknown name throws instead of returning a default.
     ''' </summary>
     Public Function lookupDrarozaToFtdiPinName(ByRef drarozaName As String) As String
-        Dim name As String
-        name = drarozaName.ToUpper.Trim
-        Select Case name
+        Select Case drarozaName.ToUpper.Trim
             Case "VIO"
                 Return "PIN_TX"
             Case "SEN"

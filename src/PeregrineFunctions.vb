@@ -235,9 +235,8 @@ Module PeregrineFunctions
 
                 ' Exceptions are swallowed so the next attempt still runs.
                 Try
-                    Dim Desc As String = vbNullChar
                     ' &H80000000 asks the driver for the device count only.
-                    D2XX_Unit_NET.FT_Status = D2XX_Unit_NET.FT_GetNumberOfDevices(DevCount, Desc, &H80000000)
+                    D2XX_Unit_NET.FT_Status = D2XX_Unit_NET.FT_GetNumberOfDevices(DevCount, vbNullChar, &H80000000)
                     ' The count is abandoned at I = LoopCount - 1 before that call's result is
                     ' examined, so a device must show up within the first 19 polls of 100 ms.
                     If (I = LoopCount - 1) Then
