@@ -379,17 +379,17 @@ Friend Class PartVectorContainer
     ''' PIN_ORDER entry, adds nothing, and "**" gives 0.
     ''' </summary>
     Private Function GetOutBuffer(ByVal HorizontalPattern As String) As Byte
-        Dim patternArray As String
+        Dim patternBits As String
         Dim patternStart As Integer
         Dim patternEnd As Integer
         patternStart = InStr(HorizontalPattern, "*")
         patternEnd = InStrRev(HorizontalPattern, "*")
-        patternArray = Mid(HorizontalPattern, patternStart + 1, patternEnd - patternStart - 1)
+        patternBits = Mid(HorizontalPattern, patternStart + 1, patternEnd - patternStart - 1)
         Dim j As Integer
         Dim colName As String
         GetOutBuffer = &H0
-        For j = 1 To Len(patternArray)
-            If Mid(patternArray, j, 1) = "1" Then
+        For j = 1 To Len(patternBits)
+            If Mid(patternBits, j, 1) = "1" Then
                 colName = "COL" & (j - 1).ToString
                 If PeregrineFunctions.PIN_ORDER.ContainsKey(colName) Then
                     'GetOutBuffer Or = GOES LIKE x= x Or

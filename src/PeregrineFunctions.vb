@@ -47,7 +47,7 @@ Module PeregrineFunctions
 
         Dim I As Integer
         Dim ii As Integer
-        Dim DelaySize As Integer
+        Dim Poll As Integer
         Dim BitBang As Byte
 
         If FT_Description = "FT232R USB UART" Then
@@ -59,14 +59,14 @@ Module PeregrineFunctions
 
             ' wait for data to get transmitted
 
-            For DelaySize = 0 To 10
+            For Poll = 0 To 10
                 If ((D2XX_Unit_NET.FT_GetStatus(D2XX_Unit_NET.FT_Handle, D2XX_Unit_NET.FT_RxQ_Bytes, D2XX_Unit_NET.FT_TxQ_Bytes, D2XX_Unit_NET.FT_EventStatus) = 0) And (D2XX_Unit_NET.FT_TxQ_Bytes = 0)) Then Exit For
                 D2XX_Unit_NET.Sleep(50)
             Next
 
-            ' DelaySize passes 10 only when all 11 polls, about 550 ms, saw a non-empty transmit
+            ' Poll passes 10 only when all 11 polls, about 550 ms, saw a non-empty transmit
             ' queue or a failed status.
-            If DelaySize > 10 Then
+            If Poll > 10 Then
                 OutputVector = -1
                 Exit Function
             End If
@@ -106,7 +106,7 @@ Module PeregrineFunctions
     Public Function OutputVectorWithReadback(ByVal BitStream() As Byte, ByVal Size As Integer) As Integer
 
         Dim I As Integer
-        Dim DelaySize As Integer
+        Dim Poll As Integer
 
         ' Purging first keeps stale bytes out of the readback, so it holds only the reply to this
         ' vector.
@@ -120,7 +120,7 @@ Module PeregrineFunctions
 
             ' wait for data to get transmitted
 
-            For DelaySize = 0 To 10
+            For Poll = 0 To 10
                 If ((D2XX_Unit_NET.FT_GetStatus(D2XX_Unit_NET.FT_Handle, D2XX_Unit_NET.FT_RxQ_Bytes, D2XX_Unit_NET.FT_TxQ_Bytes, D2XX_Unit_NET.FT_EventStatus) = 0) And (D2XX_Unit_NET.FT_TxQ_Bytes = 0)) Then Exit For
                 D2XX_Unit_NET.Sleep(50)
             Next
@@ -135,7 +135,7 @@ Module PeregrineFunctions
             End If
 
             ' wait for the receive queue to empty
-            For DelaySize = 0 To 10
+            For Poll = 0 To 10
                 If ((D2XX_Unit_NET.FT_GetStatus(D2XX_Unit_NET.FT_Handle, D2XX_Unit_NET.FT_RxQ_Bytes, D2XX_Unit_NET.FT_TxQ_Bytes, D2XX_Unit_NET.FT_EventStatus) = 0) And (D2XX_Unit_NET.FT_RxQ_Bytes = 0)) Then
                     OutputVectorWithReadback = 0
                     Exit Function
