@@ -61,11 +61,9 @@ Module Program
 
         If OpenFTDI().ToUpper.StartsWith("FAILURE") AndAlso OpenFTDI("Peregrine USB-iSPI/MIPI").ToUpper.StartsWith("FAILURE") Then Return -2
 
-        If OutputVector(Pattern.OutBuffer, Pattern.PatternSize) = -1 Then
-            CloseFTDI()
-            Return -7
-        End If
+        Dim Written As Integer = OutputVector(Pattern.OutBuffer, Pattern.PatternSize)
         CloseFTDI()
+        If Written = -1 Then Return -7
 
         If args(2) = "1" Then
             MessageBox.Show("Part Number = " & Part & ", Attenuation State = " & State & ", " & _
